@@ -19,8 +19,9 @@ Namespace Global.OposScale_CCO
 
         Public Function ReadWeight(ByRef WeightData As Integer, Timeout As Integer) As Integer
             If Not (_Claimed AndAlso DeviceEnabled) Then Return 105 'OPOS_E_DISABLED
-            If Environment.GetEnvironmentVariable("SCALE_WEIGHT") Is Nothing Then Return 112 'OPOS_E_TIMEOUT
-            WeightData = CInt(Environment.GetEnvironmentVariable("SCALE_WEIGHT"))
+            Dim weight As String = Environment.GetEnvironmentVariable("SCALE_WEIGHT")
+            If weight Is Nothing Then Return 112 'OPOS_E_TIMEOUT
+            WeightData = CInt(weight)
             Return 0
         End Function
 
