@@ -28,7 +28,7 @@ Public Class PI
     Public Function GetWeight(ItemDesc As String, UnitPrice As Decimal, oTransaction As TELLERIO_DAL.Transaction2, oCDPlugin As iCustomerDisplay) As Decimal? Implements iGetWeight.GetWeight
         GetWeight = Nothing
 
-        Dim frmGetWeight As New frmGetWeight
+        Using frmGetWeight As New frmGetWeight
         frmGetWeight.oPI = Me
         frmGetWeight.ItemDesc = ItemDesc
         frmGetWeight.UnitPrice = UnitPrice
@@ -38,6 +38,7 @@ Public Class PI
         If frmGetWeight.ShowDialog() = DialogResult.OK Then
             GetWeight = CDec(frmGetWeight.txtWeight.Text)
         End If
+        End Using
 
     End Function
 
