@@ -74,7 +74,7 @@ Public Class PI
             ' Cancel starts as True, so the edit is saved only if a handler explicitly clears it;
             ' with no subscriber, nothing is written back.
             cancelEventargs.Cancel = True
-            RaiseEvent PropertyGridSettings(CObj(oSettings), cancelEventargs)
+            RaiseEvent PropertyGridSettings(oSettings, cancelEventargs)
             If cancelEventargs.Cancel = False Then
                 'Save Settings
                 e.SettingValue = oSettings.SerializeToXML()
